@@ -21,6 +21,13 @@ Public Class SerializationTests
         Assert.Equal("2026-04-01", ds.T_Entregas.FindByNo_Entrega(0).Fecha_de_Entrega)
     End Sub
 
+    Private Shared Function ThroughXmlSerializer(Of T)(value As T) As T
+        Dim serializer As New XmlSerializer(GetType(T))
+        Dim text As New StringWriter()
+        serializer.Serialize(text, value)
+        Return CType(serializer.Deserialize(New StringReader(text.ToString())), T)
+    End Function
+
     <Fact>
     Public Sub XmlFileWithSchemaReadsBackIntoTypedTables()
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".xml")
@@ -40,10 +47,7 @@ Public Class SerializationTests
     Public Sub XmlSerializerCarriesTheDataSet(mode As SchemaSerializationMode)
         Dim ds = SchoolData()
         ds.SchemaSerializationMode = mode
-        Dim serializer As New XmlSerializer(GetType(DataSet28))
-        Dim text As New StringWriter()
-        serializer.Serialize(text, ds)
-        AssertSchoolData(CType(serializer.Deserialize(New StringReader(text.ToString())), DataSet28))
+        AssertSchoolData(ThroughXmlSerializer(ds))
     End Sub
 
     <Fact>
@@ -59,10 +63,8 @@ Public Class SerializationTests
     Public Sub TypedTableTravelsAloneThroughXmlSerializer()
         Dim alumnos As New DataSet28.T_AlumnosDataTable()
         alumnos.AddT_AlumnosRow("2026", "Ana Pérez", "RNE-001", "Académica", "4to", "A", "Secretaría", "2026-02-01")
-        Dim serializer As New XmlSerializer(GetType(DataSet28.T_AlumnosDataTable))
-        Dim text As New StringWriter()
-        serializer.Serialize(text, alumnos)
-        Dim loaded = CType(serializer.Deserialize(New StringReader(text.ToString())), DataSet28.T_AlumnosDataTable)
+        Dim loaded = ThroughXmlSerializer(alumnos)
+        Assert.Null(loaded.DataSet)
         Assert.Equal("Ana Pérez", loaded.FindByNo_Registro(0).Nombre_del_Alumno)
 
         Dim types = {DataSet28.T_AlumnosDataTable.GetTypedTableSchema(New XmlSchemaSet()),
